@@ -11,7 +11,7 @@ namespace spMD5VB
         /// <summary>
         /// The ref parameter appears in SQL as an OUTPUT parameter.
         /// </summary>
-        [System.Data.Sql.SqlProcedure]
+        [Microsoft.SqlServer.Server.SqlProcedure]
         public static void MD5(SqlString strInput, ref SqlString hash)
         {
             MD5CryptoServiceProvider provider =
