@@ -1,3 +1,4 @@
+using System;
 using System.Data;
 using System.Data.SqlClient;
 using System.Data.SqlTypes;
@@ -20,7 +21,7 @@ namespace spMD5VB
             // A SQL NULL input becomes the text "Null" here, so it gets hashed like any other
             // string.
             byte[] bs = provider.ComputeHash(enc.GetBytes(strInput.ToString()));
-            hash = enc.GetString(bs);
+            hash = BitConverter.ToString(bs).Replace("-", "");
         }
     }
 }
