@@ -44,17 +44,24 @@ namespace System.Data.SqlServer
         internal readonly DbDataReader Rows;
 
         internal SqlDataReader(DbDataReader rows) => Rows = rows;
+
+        public void Close() => Rows.Close();
     }
 
     public class SqlPipe
     {
         public void Send(string message) => Console.WriteLine(message);
 
-        public void Execute(SqlCommand command) => Send(command.ExecuteReader());
+        public void Execute(SqlCommand command)
+        {
+            var reader = command.ExecuteReader();
+            Send(reader);
+            reader.Close();
+        }
 
         public void Send(SqlDataReader reader)
         {
-            using var rows = reader.Rows;
+            var rows = reader.Rows;
             var columns = Enumerable.Range(0, rows.FieldCount);
             Console.WriteLine(string.Join("\t", columns.Select(rows.GetName)));
             while (rows.Read())

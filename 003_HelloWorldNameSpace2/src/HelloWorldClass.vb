@@ -36,6 +36,7 @@ Public Class HelloWorldClass
         command.CommandText = "SELECT 'Hello World!'"
         Dim reader As SqlDataReader = command.ExecuteReader()
         pipe.Send(reader)
+        reader.Close()
     End Sub
 
 
