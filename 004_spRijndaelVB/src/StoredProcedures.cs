@@ -42,7 +42,7 @@ namespace spRijndaelVB
             ms.Close();
             cs.Close();
 
-            EncryptedData = new SqlString(CultureInfo.InstalledUICulture.LCID, SqlCompareOptions.None, ctBytes);
+            EncryptedData = new SqlString(new string(System.Runtime.InteropServices.MemoryMarshal.Cast<byte, char>(ctBytes)), CultureInfo.InstalledUICulture.LCID, SqlCompareOptions.None);
         }
     }
 }

@@ -1,5 +1,7 @@
+using System;
 using System.Data.SqlTypes;
 using System.IO;
+using System.Runtime.InteropServices;
 using System.Security.Cryptography;
 using System.Text;
 using Xunit;
@@ -19,16 +21,18 @@ public class ProcedureTests
     [Fact]
     public void RijndaelEncryptDecryptsWithTheKeyDerivedFromThePassword()
     {
+        // The cipher of "Hello World!" under "password" holds a lone UTF-16 surrogate, which must
+        // reach the caller unchanged.
         SqlString encrypted = default, other = default;
-        spRijndaelVB.StoredProcedures.RijndaelEncrypt("some text", "password", ref encrypted);
-        spRijndaelVB.StoredProcedures.RijndaelEncrypt("some text", "passwort", ref other);
+        spRijndaelVB.StoredProcedures.RijndaelEncrypt("Hello World!", "password", ref encrypted);
+        spRijndaelVB.StoredProcedures.RijndaelEncrypt("Hello World!", "passwort", ref other);
         Assert.NotEqual(encrypted.GetUnicodeBytes(), other.GetUnicodeBytes());
 
         var derived = new PasswordDeriveBytes("password", Encoding.ASCII.GetBytes("8"));
         using var aes = Aes.Create();
         var decryptor = aes.CreateDecryptor(derived.GetBytes(32), derived.GetBytes(16));
         using var stream = new CryptoStream(
-            new MemoryStream(encrypted.GetUnicodeBytes()), decryptor, CryptoStreamMode.Read);
-        Assert.Equal("some text", new StreamReader(stream, Encoding.Unicode).ReadToEnd());
+            new MemoryStream(MemoryMarshal.AsBytes(encrypted.Value.AsSpan()).ToArray()), decryptor, CryptoStreamMode.Read);
+        Assert.Equal("Hello World!", new StreamReader(stream, Encoding.Unicode).ReadToEnd());
     }
 }
