@@ -21,7 +21,7 @@ namespace spMD5VB
             // A SQL NULL input becomes the text "Null" here, so it gets hashed like any other
             // string.
             byte[] bs = provider.ComputeHash(enc.GetBytes(strInput.ToString()));
-            hash = BitConverter.ToString(bs).Replace("-", "");
+            hash = Convert.ToHexString(bs);
         }
     }
 }

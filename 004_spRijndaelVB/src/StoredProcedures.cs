@@ -6,6 +6,7 @@ using System.Security.Cryptography;
 using System.Text;
 using System.IO;
 using System.Globalization;
+using System.Runtime.InteropServices;
 
 namespace spRijndaelVB
 {
@@ -42,7 +43,7 @@ namespace spRijndaelVB
             ms.Close();
             cs.Close();
 
-            EncryptedData = new SqlString(new string(System.Runtime.InteropServices.MemoryMarshal.Cast<byte, char>(ctBytes)), CultureInfo.InstalledUICulture.LCID, SqlCompareOptions.None);
+            EncryptedData = new SqlString(new string(MemoryMarshal.Cast<byte, char>(ctBytes)), CultureInfo.InstalledUICulture.LCID, SqlCompareOptions.None);
         }
     }
 }
